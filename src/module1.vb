@@ -303,7 +303,7 @@ Module Module1
           myObj = New myObjClass
           myObj.SearchStr = SearchStr
           ' The cast requires the created COM object to be a ScriptControl.
-          mySC = CType(Activator.CreateInstance(Type.GetTypeFromCLSID(New Guid("0E59F1D5-1FBE-11D0-8FF2-00A0D10038BC"))), MSScriptControl.ScriptControl)
+          mySC = CType(CreateObject("MSScriptControl.ScriptControl"), MSScriptControl.ScriptControl)
           mySC.Language = ScriptLanguage
           ' With False the script must prefix members with "findObj.", e.g. findObj.TargetStr.
           mySC.AddObject("findObj", myObj, False)
