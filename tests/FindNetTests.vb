@@ -25,6 +25,12 @@ Public Class FindNetTests
     Return output.ToString
   End Function
 
+  Private Shared Function FruitsFile() As String
+    Dim inputFile As String = IO.Path.GetTempFileName
+    IO.File.WriteAllText(inputFile, Fruits)
+    Return inputFile
+  End Function
+
   Private Shared Function Lines(ParamArray printed() As String) As String
     Return String.Join(Environment.NewLine, printed) & Environment.NewLine
   End Function
@@ -80,16 +86,14 @@ Public Class FindNetTests
 
   <Fact>
   Public Sub FileNameIsPrintedOnceBeforeTheFirstHit()
-    Dim inputFile As String = IO.Path.GetTempFileName
-    IO.File.WriteAllText(inputFile, Fruits)
+    Dim inputFile As String = FruitsFile()
     Assert.Equal(Lines("FileName: " & inputFile & vbCrLf, "apple pie", "red apple"),
                  Run("", "apple", "-InputFile", inputFile, "-DisplayFileName"))
   End Sub
 
   <Fact>
   Public Sub ProgramStartsOnTheFileInItsWorkingFolder()
-    Dim inputFile As String = IO.Path.GetTempFileName, workFolder As String = inputFile & ".dir"
-    IO.File.WriteAllText(inputFile, Fruits)
+    Dim inputFile As String = FruitsFile(), workFolder As String = inputFile & ".dir"
     IO.Directory.CreateDirectory(workFolder)
     Run("", "apple", "-InputFile", inputFile, "-Program", "/bin/cp", "-ProgramArgs", "%s copy.txt", "-ProgramTempDir", workFolder)
     Dim copied As String = IO.Path.Combine(workFolder, "copy.txt")
@@ -102,8 +106,7 @@ Public Class FindNetTests
 
   <Fact>
   Public Sub MissingProgramIsDropped()
-    Dim inputFile As String = IO.Path.GetTempFileName
-    IO.File.WriteAllText(inputFile, Fruits)
+    Dim inputFile As String = FruitsFile()
     Assert.Equal(Lines("apple pie", "red apple"), Run("", "apple", "-InputFile", inputFile, "-Program", "/no/such/program"))
   End Sub
 
