@@ -108,8 +108,8 @@ Module Module1
           displayGyou = False
         ElseIf UCase(args(i)) = "/I" Or UCase(args(i)) = "-I" Then
           iCaseSensitive = True
-          ' The pattern is uppercased here and each line just before matching. The script still
-          ' gets the line as read.
+          ' The pattern is uppercased here and each line just before matching; /R takes the pattern as
+          ' given, with IgnoreCase. The script still gets the line as read.
           iSearchStr = UCase(iSearchStr)
         ElseIf UCase(args(i)) = "/C" Or UCase(args(i)) = "-C" Then
           displayCount = True
@@ -132,7 +132,7 @@ Module Module1
           displayAfterLine = 0
         ElseIf UCase(args(i)) = "/DISPLAYFILENAME" Or UCase(args(i)) = "-DISPLAYFILENAME" Then
           DisplayFileName = True
-        ElseIf UCase(args(i)) = "/SOUNDHITFILE" Or UCase(args(i)) = "-SOUNDHITFILE" Then
+        ElseIf (UCase(args(i)) = "/SOUNDHITFILE" Or UCase(args(i)) = "-SOUNDHITFILE") And i < x - 1 Then
           ' The sound file and the spoken message share one player, so whichever option comes
           ' first is kept.
           If Nothing Is SoundPlayerObject Then
@@ -294,7 +294,7 @@ Module Module1
       Select Case SearchMode
         Case 1
           If iCaseSensitive = True Then
-            myRegexObj = New Regex(SearchStr, RegexOptions.IgnoreCase Or RegexOptions.Compiled)
+            myRegexObj = New Regex(args(0), RegexOptions.IgnoreCase Or RegexOptions.Compiled)
           Else
             myRegexObj = New Regex(SearchStr, RegexOptions.Compiled)
           End If
@@ -328,7 +328,6 @@ Module Module1
       backChar = 0 '直前の文字コード
       ' The input is read one character at a time so CR, LF and CRLF all end a line.
       chrValue = sr.Read
-      ' Characters after the last CR or LF never reach the line handling below.
       Do While 0 <= chrValue
         If chrValue = 13 Or chrValue = 10 Then
           ' The LF of a CRLF pair is skipped so the pair counts as one line break. A lone LF or CR
@@ -453,6 +452,8 @@ Module Module1
         End If
         backChar = chrValue
         chrValue = sr.Read
+        ' A last line without a line break is ended as if one followed it.
+        If chrValue < 0 And 0 < str.Length Then chrValue = 10
       Loop
       sr.Close()
       If displayCount = True Then

@@ -38,6 +38,7 @@ Public Class FindNetTests
   <Fact>
   Public Sub PrintsTheLinesThatContainThePattern()
     Assert.Equal(Lines("apple pie", "red apple"), Run(Fruits, "apple"))
+    Assert.Equal(Lines("apple pie", "red apple", "apple crumble"), Run(Fruits & "apple crumble", "apple"))
   End Sub
 
   <Fact>
@@ -63,6 +64,7 @@ Public Class FindNetTests
   <Fact>
   Public Sub RegularExpressionPattern()
     Assert.Equal(Lines("red apple"), Run(Fruits, "^\w+ a", "/R"))
+    Assert.Equal(Lines("red apple"), Run(Fruits, "^\w+ a", "/R", "/I"))
   End Sub
 
   <Fact>
