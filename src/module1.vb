@@ -20,11 +20,11 @@ Module Module1
     Dim myRegexObj As System.Text.RegularExpressions.Regex = Nothing
     Dim SearchStr As String
     Dim SearchMode As Integer
-    Dim iCaseSensitive As Boolean
+    Dim iIgnoreCase As Boolean
     ' Element 0 is the program path as invoked, used for the default script name and the usage
     ' text.
-    Dim GetCommandLine() As String = Environment.GetCommandLineArgs()
-    Dim hitLine As ULong
+    Dim CommandLineArgs() As String = Environment.GetCommandLineArgs()
+    Dim lineNumber As ULong
     Dim tempStr As String
     Dim iSearchStr As String
     Dim cnt As ULong
@@ -41,7 +41,7 @@ Module Module1
     Dim ProgramTempDir As String = ""
     ' The script file defaults to the program path with ".script" appended, e.g.
     ' "C:\tools\find.net.exe" gives "C:\tools\find.net.exe.script".
-    Dim ScriptFileName As String = GetCommandLine(0) & ".script"
+    Dim ScriptFileName As String = CommandLineArgs(0) & ".script"
     Dim mySC As MSScriptControl.ScriptControl = Nothing
     Dim myObj As myObjClass = Nothing
     Dim ScriptFileStr As String
@@ -69,7 +69,7 @@ Module Module1
     Dim VoiceListStr As String = ""
     Dim print_version As Boolean = False
 
-    hitLine = 0
+    lineNumber = 0
     backgyou = 0
     displayBeforeLine = 0
     displayAfterLine = 0
@@ -107,7 +107,7 @@ Module Module1
         If UCase(args(i)) = "/V" Or UCase(args(i)) = "-V" Then
           displayGyou = False
         ElseIf UCase(args(i)) = "/I" Or UCase(args(i)) = "-I" Then
-          iCaseSensitive = True
+          iIgnoreCase = True
           ' The pattern is uppercased here and each line just before matching; /R takes the pattern as
           ' given, with IgnoreCase. The script still gets the line as read.
           iSearchStr = UCase(iSearchStr)
@@ -231,7 +231,7 @@ Module Module1
       End If
       ' The settings are printed, and the search still runs afterwards.
       If print_version = True Then
-        WriteVersion(GetCommandLine(0))
+        WriteVersion(CommandLineArgs(0))
         Console.Write("検索文字列 :「" & iSearchStr & "」: (")
         Select Case SearchMode
           Case 0
@@ -293,7 +293,7 @@ Module Module1
       SearchStr = iSearchStr
       Select Case SearchMode
         Case 1
-          If iCaseSensitive = True Then
+          If iIgnoreCase = True Then
             myRegexObj = New Regex(args(0), RegexOptions.IgnoreCase Or RegexOptions.Compiled)
           Else
             myRegexObj = New Regex(SearchStr, RegexOptions.Compiled)
@@ -322,7 +322,7 @@ Module Module1
       End If
 
       cnt = 0 'カウント
-      hitLine = 0 '行数
+      lineNumber = 0 '行数
 
       str = ""
       backChar = 0 '直前の文字コード
@@ -336,9 +336,9 @@ Module Module1
             'do nothing
           Else
             ' Physical line number from 1, with empty lines counted.
-            hitLine += 1UL
+            lineNumber += 1UL
             tempStr = str
-            If iCaseSensitive = True Then
+            If iIgnoreCase = True Then
               tempStr = UCase(tempStr)
             End If
             '.........検索
@@ -361,7 +361,7 @@ Module Module1
                 ' Cleared before each call, so a script that never sets ansBool reports no hit.
                 myObj.ansBool = False
                 myObj.TargetStr = str
-                myObj.Line = CStr(hitLine)
+                myObj.Line = CStr(lineNumber)
                 ' The function takes no arguments and reads its input from findObj.
                 mySC.Run(iUserDefineFunctionName)
                 If myObj.ansBool = True Then
@@ -418,7 +418,7 @@ Module Module1
                     End If
                   Next 'i
                 End If
-                Console.WriteLine(CreateDisplayString(DisplayIsGyoHAppend, CLng(hitLine), str))
+                Console.WriteLine(CreateDisplayString(DisplayIsGyoHAppend, CLng(lineNumber), str))
                 If Not SoundPlayerObject Is Nothing Then
                   ' PlaySync blocks, so reading resumes only after the sound ends.
                   SoundPlayerObject.PlaySync()
@@ -426,12 +426,12 @@ Module Module1
               End If
             Else
               If DisplayNohit = True Then
-                Console.WriteLine(CreateDisplayString(DisplayIsGyoHAppend, CLng(hitLine), str))
+                Console.WriteLine(CreateDisplayString(DisplayIsGyoHAppend, CLng(lineNumber), str))
               End If
               ' Lines shown as after-context are not buffered, so they are not printed again as
               ' before-context.
               If 0 < backgyou Then
-                Console.WriteLine(CreateDisplayString(DisplayIsGyoHAppend, CLng(hitLine), str))
+                Console.WriteLine(CreateDisplayString(DisplayIsGyoHAppend, CLng(lineNumber), str))
                 backgyou -= 1
               Else
                 If Not displayBefore Is Nothing Then
@@ -441,7 +441,7 @@ Module Module1
                     displayBefore(i) = displayBefore(i - 1)
                   Next 'i
                   ' Stored already formatted, with the line number taken when the line was read.
-                  displayBefore(0) = CreateDisplayString(DisplayIsGyoHAppend, CLng(hitLine), str)
+                  displayBefore(0) = CreateDisplayString(DisplayIsGyoHAppend, CLng(lineNumber), str)
                 End If
               End If
             End If
@@ -462,7 +462,7 @@ Module Module1
       End If
     Else
       ' With no arguments at all, only the usage text is printed, to standard error.
-      Usage(ScriptFileName, ScriptFileCharset, ScriptLanguage, GetCommandLine(0), SpeakMessageOnlyEnglish, VoiceListStr)
+      Usage(ScriptFileName, ScriptFileCharset, ScriptLanguage, CommandLineArgs(0), SpeakMessageOnlyEnglish, VoiceListStr)
     End If
 
   End Sub
