@@ -136,7 +136,7 @@ Module Module1
           ' The sound file and the spoken message share one player, so whichever option comes
           ' first is kept.
           If Nothing Is SoundPlayerObject Then
-            SoundFileName = CStr((args(i + 1)))
+            SoundFileName = args(i + 1)
             Try
               SoundPlayerObject = New SoundPlayer(SoundFileName)
             Catch ex As System.Exception
@@ -146,7 +146,7 @@ Module Module1
           End If
         ElseIf (UCase(args(i)) = "/SPEAKHITMESSAGE" Or UCase(args(i)) = "-SPEAKHITMESSAGE") And i < x - 1 Then
           If Nothing Is SoundPlayerObject Then
-            SpeakMessage = CStr((args(i + 1)))
+            SpeakMessage = args(i + 1)
             ' The message is spoken once, into memory, and the player gets its own stream over a
             ' copy of the bytes.
             SpeakSynth.SetOutputToWaveStream(MemoryWavStream)
@@ -159,32 +159,32 @@ Module Module1
             End Try
           End If
         ElseIf (UCase(args(i)) = "/SCRIPTFILE" Or UCase(args(i)) = "-SCRIPTFILE") And i < x - 1 Then
-          ScriptFileName = CStr((args(i + 1)))
+          ScriptFileName = args(i + 1)
           i = i + 1
         ElseIf (UCase(args(i)) = "/INPUTFILE" Or UCase(args(i)) = "-INPUTFILE") And i < x - 1 Then
-          InputFile = CStr((args(i + 1)))
+          InputFile = args(i + 1)
           i = i + 1
         ElseIf (UCase(args(i)) = "/SCRIPTLANGUAGE" Or UCase(args(i)) = "-SCRIPTLANGUAGE") And i < x - 1 Then
-          ScriptLanguage = CStr((args(i + 1)))
+          ScriptLanguage = args(i + 1)
           i = i + 1
         ElseIf (UCase(args(i)) = "/SCRIPTFILE_CHARSET" Or UCase(args(i)) = "-SCRIPTFILE_CHARSET") And i < x - 1 Then
-          ScriptFileCharset = CStr((args(i + 1)))
+          ScriptFileCharset = args(i + 1)
           i = i + 1
         ElseIf (UCase(args(i)) = "/INPUTFILE_CHARSET" Or UCase(args(i)) = "-INPUTFILE_CHARSET") And i < x - 1 Then
-          InputFileCharset = CStr((args(i + 1)))
+          InputFileCharset = args(i + 1)
           i = i + 1
         ElseIf (UCase(args(i)) = "/PROGRAM" Or UCase(args(i)) = "-PROGRAM") And i < x - 1 Then
-          Program = CStr((args(i + 1)))
+          Program = args(i + 1)
           i = i + 1
           ' A program path that does not exist is dropped, and nothing is launched.
           If File.Exists(Program) = False Then
             Program = ""
           End If
         ElseIf (UCase(args(i)) = "/PROGRAMARGS" Or UCase(args(i)) = "-PROGRAMARGS") And i < x - 1 Then
-          ProgramArgs = CStr((args(i + 1)))
+          ProgramArgs = args(i + 1)
           i = i + 1
         ElseIf (UCase(args(i)) = "/PROGRAMTEMPDIR" Or UCase(args(i)) = "-PROGRAMTEMPDIR") And i < x - 1 Then
-          ProgramTempDir = CStr((args(i + 1)))
+          ProgramTempDir = args(i + 1)
           i = i + 1
           If Directory.Exists(ProgramTempDir) = False Then
             ProgramTempDir = ""
