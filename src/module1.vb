@@ -26,7 +26,6 @@ Module Module1
     Dim CommandLineArgs() As String = Environment.GetCommandLineArgs()
     Dim lineNumber As ULong
     Dim tempStr As String
-    Dim iSearchStr As String
     Dim cnt As ULong
     Dim chrValue As Integer
     Dim backChar As Integer
@@ -99,7 +98,7 @@ Module Module1
 
     Dim x As Integer = args.Length
     If 0 < x Then
-      iSearchStr = args(0)
+      SearchStr = args(0)
       Dim i As Integer = 1
       Do While i < x
         ' The options /C, /DisplayNoHit, /N, -AfterLine and -BeforeLine reset each other's flags,
@@ -110,7 +109,7 @@ Module Module1
           iIgnoreCase = True
           ' The pattern is uppercased here and each line just before matching; /R takes the pattern as
           ' given, with IgnoreCase. The script still gets the line as read.
-          iSearchStr = UCase(iSearchStr)
+          SearchStr = UCase(SearchStr)
         ElseIf UCase(args(i)) = "/C" Or UCase(args(i)) = "-C" Then
           displayCount = True
           DisplayNohit = False
@@ -227,12 +226,11 @@ Module Module1
         DisplayFileName = False
         Program = ""
         ProgramTempDir = ""
-        DisplayFileName = False
       End If
       ' The settings are printed, and the search still runs afterwards.
       If print_version = True Then
         WriteVersion(CommandLineArgs(0))
-        Console.Write("検索文字列 :「" & iSearchStr & "」: (")
+        Console.Write("検索文字列 :「" & SearchStr & "」: (")
         Select Case SearchMode
           Case 0
             Console.WriteLine("単純検索)")
@@ -290,7 +288,6 @@ Module Module1
           Console.WriteLine("-SpeakMessage : " & SpeakMessage)
         End If
       End If
-      SearchStr = iSearchStr
       Select Case SearchMode
         Case 1
           If iIgnoreCase = True Then
